@@ -46,6 +46,12 @@ Public Class PP_PayUFailure
 
     Dim _genFun As New GenFunction
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        If Not IsPostBack Then
+            bkslno = Request.QueryString("Bkslno")
+            hosCode = Request.QueryString("MhCode")
+            LoadDetails()
+            UpdateAppointment(bkslno, PgSlno, PunSlno)
+        End If
     End Sub
 
     Private Sub LoadDetails()
