@@ -11,8 +11,8 @@ Namespace Cylaza.Mediware.CAS.Core
             Return DbProviderFactories.GetFactory(ConfigurationManager.ConnectionStrings("Hospital").ProviderName)
         End Function
 
-        Private Function NewCommand(ByVal sql As String, ByVal values() As Object) As DbCommand
-            Dim connection As DbConnection = Factory().CreateConnection()
+        Private Function NewCommand(ByVal factory As DbProviderFactory, ByVal sql As String, ByVal values() As Object) As DbCommand
+            Dim connection As DbConnection = factory.CreateConnection()
             connection.ConnectionString = ConfigurationManager.ConnectionStrings("Hospital").ConnectionString
             Dim command As DbCommand = connection.CreateCommand()
             command.CommandText = sql
@@ -27,8 +27,9 @@ Namespace Cylaza.Mediware.CAS.Core
 
         Public Function GetTable(ByVal sql As String, ByVal ParamArray values() As Object) As DataTable
             Dim table As New DataTable
-            Using command As DbCommand = NewCommand(sql, values), connection As DbConnection = command.Connection,
-                  adapter As DbDataAdapter = Factory().CreateDataAdapter()
+            Dim provider As DbProviderFactory = Factory()
+            Using command As DbCommand = NewCommand(provider, sql, values), connection As DbConnection = command.Connection,
+                  adapter As DbDataAdapter = provider.CreateDataAdapter()
                 adapter.SelectCommand = command
                 adapter.Fill(table)
             End Using
@@ -37,7 +38,7 @@ Namespace Cylaza.Mediware.CAS.Core
 
         ''' <summary>Returns the number of rows changed.</summary>
         Public Function Execute(ByVal sql As String, ByVal ParamArray values() As Object) As Integer
-            Using command As DbCommand = NewCommand(sql, values), connection As DbConnection = command.Connection
+            Using command As DbCommand = NewCommand(Factory(), sql, values), connection As DbConnection = command.Connection
                 connection.Open()
                 Return command.ExecuteNonQuery()
             End Using
