@@ -79,7 +79,7 @@ Public Class PP_PayUFailure
         End If
         Dim dtFeeDetails As DataTable = (New PortalUserBLL).GetPortalSettings(hosCode)
         If dtFeeDetails.Rows.Count > 0 Then
-            If Not IsNothing(dtFeeDetails.Rows(0)("PSN_APPAMOUNT")) Then
+            If Not IsDBNull(dtFeeDetails.Rows(0)("PSN_APPAMOUNT")) Then
                 ' Two decimals with digit grouping off (last argument 0 = TriState.False), e.g.
                 ' 1500 becomes "1500.00", not "1,500.00".
                 Amount = FormatNumber(dtFeeDetails.Rows(0)("PSN_APPAMOUNT"), 2, , , 0)
@@ -96,9 +96,10 @@ Public Class PP_PayUFailure
             If Not IsDBNull(dtapp.Rows(0)("Dob")) Then
                 ' The date of birth is formatted as dd/MM/yyyy and parsed back into dtDob.
                 _genFun.ConvertToDate(_genFun.GetDateString(CDate(dtapp.Rows(0)("Dob")), "dd/MM/yyyy"), dtDob, "dd/MM/yyyy")
-                ' DateDiff by year counts year boundaries crossed, not birthdays, e.g. born
-                ' 31/12/2000 gives 24 on 01/01/2024.
+                ' DateDiff by year counts year boundaries crossed, so one is taken off while this
+                ' year's birthday is still to come, e.g. born 31/12/2000 gives 23 on 01/01/2024.
                 PatAge = DateDiff(DateInterval.Year, dtDob, Date.Now.Date)
+                If dtDob.AddYears(PatAge) > Date.Now.Date Then PatAge -= 1
                 PatientAge = PatAge & "Y"
             Else
                 PatientAge = ""
@@ -173,10 +174,12 @@ Public Class PP_PayUFailure
     End Sub
     ''' <summary>
     ''' Marks the booking's payment as failed ("F") and records the gateway reference and error
-    ''' reason. Returns True only when the update reports Boolean True.
+    ''' reason. Returns True only when the update reports Boolean True. A post whose hash is not
+    ''' the gateway's changes nothing and returns False.
     ''' </summary>
     Private Function UpdateAppointment(ByVal BookingSlno As String, ByVal PgSlno As String, _
                                           ByVal PunSlno As String) As Boolean
+        If Not IsGatewayHashValid() Then Return False
         Dim AdvCode As String = ""
         Dim DtAdvfee As Double = Nothing
         Dim DtResult As Object
@@ -279,6 +282,21 @@ Public Class PP_PayUFailure
         Else
             Return False
         End If
+    End Function
+    ''' <summary>
+    ''' True when the posted hash is the gateway's reverse hash of the posted fields, the SHA-512 of
+    ''' [additionalCharges|]salt|status||||||udf5|udf4|udf3|udf2|udf1|email|firstname|productinfo|amount|txnid|key,
+    ''' with the merchant salt from the PayUSalt app setting.
+    ''' </summary>
+    Private Function IsGatewayHashValid() As Boolean
+        Dim hashText As String = System.Configuration.ConfigurationManager.AppSettings("PayUSalt")
+        For Each field As String In {"status", "", "", "", "", "", "udf5", "udf4", "udf3", "udf2", "udf1", _
+                                     "email", "firstname", "productinfo", "amount", "txnid", "key"}
+            hashText = hashText & "|" & Request.Form(field)
+        Next
+        If Request.Form("additionalCharges") <> "" Then hashText = Request.Form("additionalCharges") & "|" & hashText
+        Dim hash As Byte() = SHA512.Create().ComputeHash(System.Text.Encoding.UTF8.GetBytes(hashText))
+        Return String.Equals(BitConverter.ToString(hash).Replace("-", ""), Request.Form("hash"), StringComparison.OrdinalIgnoreCase)
     End Function
     ''' <summary>
     ''' Turns a gateway error code into the readable reason stored with the booking. Matching

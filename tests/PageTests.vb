@@ -1,3 +1,6 @@
+Imports System.Configuration
+Imports System.Security.Cryptography
+Imports System.Text
 Imports System.Text.RegularExpressions
 Imports Xunit
 
@@ -10,9 +13,14 @@ Public Class PageTests
         TestDb.Create()
     End Sub
 
-    Private Shared Function PostFailure(ByVal errorCode As String, Optional ByVal booking As Integer = 1) As String
+    Private Shared Function PostFailure(ByVal errorCode As String, Optional ByVal booking As Integer = 1,
+                                        Optional ByVal hash As String = Nothing) As String
+        ' The gateway signs status, txnid and key (and the fields it leaves empty) with the merchant salt.
+        If hash Is Nothing Then hash = BitConverter.ToString(SHA512.Create().ComputeHash(Encoding.UTF8.GetBytes(
+            ConfigurationManager.AppSettings("PayUSalt") & "|failure" & New String("|"c, 15) & "T1|K1")))
         ' The page's HTML with each run of white space made one space.
-        Dim html As String = SiteHost.Post("Bkslno=" & booking & "&MhCode=H1", "payuMoneyId=PAY123&Error=" & errorCode, "7")
+        Dim html As String = SiteHost.Post("Bkslno=" & booking & "&MhCode=H1", "payuMoneyId=PAY123&Error=" & errorCode &
+                                           "&status=failure&txnid=T1&key=K1&hash=" & hash.Replace("-", ""), "7")
         Return Regex.Replace(html, "\s+", " ")
     End Function
 
@@ -25,6 +33,12 @@ Public Class PageTests
     Public Sub FailedPaymentIsRecorded()
         PostFailure("e502")
         Assert.Equal({"F", "PAY123", "Transaction_aborted", "N"}, Recorded())
+    End Sub
+
+    <Fact>
+    Public Sub PostNotSignedByTheGatewayChangesNothing()
+        PostFailure("e502", hash:="0")
+        Assert.Equal({DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value}, Recorded())
     End Sub
 
     <Fact>
