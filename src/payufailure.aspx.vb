@@ -80,9 +80,8 @@ Public Class PP_PayUFailure
         Dim dtFeeDetails As DataTable = (New PortalUserBLL).GetPortalSettings(hosCode)
         If dtFeeDetails.Rows.Count > 0 Then
             If Not IsDBNull(dtFeeDetails.Rows(0)("PSN_APPAMOUNT")) Then
-                ' Two decimals with digit grouping off (last argument 0 = TriState.False), e.g.
-                ' 1500 becomes "1500.00", not "1,500.00".
-                Amount = FormatNumber(dtFeeDetails.Rows(0)("PSN_APPAMOUNT"), 2, , , 0)
+                ' Two decimals with digit grouping off, e.g. 1500 becomes "1500.00", not "1,500.00".
+                Amount = FormatNumber(dtFeeDetails.Rows(0)("PSN_APPAMOUNT"), 2, , , TriState.False)
             Else
                 Amount = ""
             End If
