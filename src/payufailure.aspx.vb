@@ -66,7 +66,7 @@ Public Class PP_PayUFailure
         dtUserInfo = (New PortalUserBLL).UserDetails(Val(PunSlno))
         'New appointment table 
         dtapp = (New AppointmentBLL).GetAppointmentInfo(bkslno, hosCode, "", "S")
-        Dim dtoption As New HospitalSettingsDto
+        Dim dtoption As HospitalSettingsDto
         Dim _setBLL As New SettingsBLL()
         dtoption = _setBLL.GetHospitalSettings()
         ' AppointmentMode 0 means slot booking ("S", shown by start time); any other value means
@@ -182,7 +182,7 @@ Public Class PP_PayUFailure
         Dim AdvCode As String = ""
         Dim DtAdvfee As Double = Nothing
         Dim DtResult As Object
-        Dim DtConfee As String = CStr(0.0)
+        Dim DtConfee As String = "0"
         Dim PortalSettings As DataTable
         Dim BlCode As String = ""
         Dim OpCounterCode As String = ""
@@ -253,7 +253,7 @@ Public Class PP_PayUFailure
             .BkSlno = BookingSlno
             .MultiHospitalCode = hosCode.ToString
             ' payuMoneyId and Error come from the form fields the gateway posts back to this page.
-            .RefNumber = Request.Form("payuMoneyId").Trim.ToString
+            .RefNumber = Request.Form("payuMoneyId").Trim
             .ResponseString = GetErrorCode(Request.Form("Error"))
             ' ApBk_CAppDate is parsed as dd/MM/yyyy into the DTO's appointment date.
             _genFun.ConvertToDate(AppointDetails.Rows(0)("ApBk_CAppDate"), .AppDate, "dd/MM/yyyy")
@@ -268,7 +268,6 @@ Public Class PP_PayUFailure
             .PatientNumber = AppointDetails.Rows(0)("ApBk_PtNo")
             .DoCode = AppointDetails.Rows(0)("ApBk_DoctorCode")
         End With
-        DtResult = New Object
         ' The final argument "F" selects the failed-payment status.
         DtResult = (New PortalUserBLL).UpdateAppointmentStatus(updateApp, Nothing, "F")
         ' A result that is not Boolean counts as a failed update, the same as False.
